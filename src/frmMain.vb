@@ -20,7 +20,7 @@ Public Class frmMain
     End Sub
 
     Private Sub txtSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
-        Dim dl(0 To 1) As M10_API.EMAIL_ADDRESS
+        Dim dl(0 To 0) As M10_API.EMAIL_ADDRESS
 
         dl(0).address = txtAddress.Text
         dl(0).isSpeedDial = 0
