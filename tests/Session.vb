@@ -1,8 +1,3 @@
-Imports System.Collections.Concurrent
-Imports System.IO
-Imports System.Threading
-Imports System.Windows.Forms
-
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
