@@ -165,7 +165,8 @@ int main(int argc, char **argv)
             text[len] = 0;
             while ((nl = strchr(text, '\n')) || len == sizeof text - 1) {
                 size_t used = nl ? (size_t)(nl - text) + 1 : len;
-                text[used - 1] = 0;
+                if (nl)
+                    *nl = 0;
                 take_line(text);
                 memmove(text, text + used, len - used + 1);
                 len -= used;
