@@ -15,8 +15,12 @@ Public Class frmMain
     End Sub
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
-        ' Convert.ToInt32 throws on empty or non-numeric port text.
-        ConfigureModem(Convert.ToInt32(txtPort.Text)) ' Configure the modem on the com port
+        Dim port As Integer
+        If Integer.TryParse(txtPort.Text, port) Then
+            ConfigureModem(port) ' Configure the modem on the com port
+        Else
+            lblStatus.Text = "Enter the COM port number."
+        End If
     End Sub
 
     Private Sub txtSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
@@ -33,6 +37,7 @@ Public Class frmMain
             dl, "", txtMsg.Text)
 
         txtLog.Text += "Me: " + txtMsg.Text + vbCrLf
+        txtLog.SelectionStart = txtLog.TextLength
         txtLog.ScrollToCaret()
 
         txtMsg.Text = ""

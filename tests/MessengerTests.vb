@@ -10,6 +10,19 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StartWithAnEmptyOrNonNumericPortAsksForThePortNumber()
+        Using s As New Session()
+            For Each port As String In {"", "COM5"}
+                Assert.Equal("Enter the COM port number.", s.OnUi(Function()
+                                                                      s.Find("txtPort").Text = port
+                                                                      CType(s.Find("btnStart"), Button).PerformClick()
+                                                                      Return s.Find("lblStatus").Text
+                                                                  End Function))
+            Next
+        End Using
+    End Sub
+
 End Class
 
 Public Class TwoSatellites
