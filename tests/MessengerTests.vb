@@ -14,11 +14,7 @@ Public Class StartTests
     Public Sub StartWithAnEmptyOrNonNumericPortAsksForThePortNumber()
         Using s As New Session()
             For Each port As String In {"", "COM5"}
-                Assert.Equal("Enter the COM port number.", s.OnUi(Function()
-                                                                      s.Find("txtPort").Text = port
-                                                                      CType(s.Find("btnStart"), Button).PerformClick()
-                                                                      Return s.Find("lblStatus").Text
-                                                                  End Function))
+                Assert.Equal("Enter the COM port number.", s.Start(port))
             Next
         End Using
     End Sub

@@ -37,11 +37,7 @@ Public Class Session
         WaitFor(Function() File.Exists(Path.Combine(ports, "COM5")))
         ui.Start()
         shown.WaitOne()
-        Rebooting = OnUi(Function()
-                             Find("txtPort").Text = "5"
-                             CType(Find("btnStart"), Button).PerformClick()
-                             Return Find("lblStatus").Text
-                         End Function)
+        Rebooting = Start("5")
         WaitFor(Function() OnUi(Function() Find("btnSend").Enabled))
         Ready = OnUi(Function() Find("lblStatus").Text)
     End Sub
@@ -65,6 +61,15 @@ Public Class Session
 
     Public Function ModemSaid(ByVal line As String) As Boolean
         Return WaitFor(Function() Output.Contains(line))
+    End Function
+
+    ''' <summary>Types the port and presses Start; returns lblStatus right after.</summary>
+    Public Function Start(ByVal port As String) As String
+        Return OnUi(Function()
+                        Find("txtPort").Text = port
+                        CType(Find("btnStart"), Button).PerformClick()
+                        Return Find("lblStatus").Text
+                    End Function)
     End Function
 
     Public Sub Send(ByVal address As String, ByVal text As String)
