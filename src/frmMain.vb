@@ -23,7 +23,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub txtSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
+    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
         Dim dl(0 To 0) As M10_API.EMAIL_ADDRESS
 
         dl(0).address = txtAddress.Text
