@@ -190,16 +190,16 @@ Public Class frmMain
         End If
 
         Select Case buff(5)
-            Case 0 : lblStatus.Text += "Modem idle."
-            Case 1 : lblStatus.Text += "Modem sending message."
-            Case 2 : lblStatus.Text += "Modem sending a report."
-            Case 3 : lblStatus.Text += "Modem sending a global gram."
-            Case 4 : lblStatus.Text += "Modem receiving a message."
-            Case 5 : lblStatus.Text += "Modem receiving a command."
-            Case 6 : lblStatus.Text += "Modem receiving a globalgram."
-            Case 7 : lblStatus.Text += "Modem performing a self test."
-            Case 8 : lblStatus.Text += "Modem performing a local loop back."
-            Case 9 : lblStatus.Text += "Modem performaing gatway loop back."
+            Case M10_API.SC_STATE_VAL.IDLE : lblStatus.Text += "Modem idle."
+            Case M10_API.SC_STATE_VAL.SNDING_MSG : lblStatus.Text += "Modem sending message."
+            Case M10_API.SC_STATE_VAL.SNDING_RPT : lblStatus.Text += "Modem sending a report."
+            Case M10_API.SC_STATE_VAL.SNDING_GLBLGRM : lblStatus.Text += "Modem sending a global gram."
+            Case M10_API.SC_STATE_VAL.RCVING_MSG : lblStatus.Text += "Modem receiving a message."
+            Case M10_API.SC_STATE_VAL.RCVING_CMND : lblStatus.Text += "Modem receiving a command."
+            Case M10_API.SC_STATE_VAL.RCVING_GLBLGRM : lblStatus.Text += "Modem receiving a globalgram."
+            Case M10_API.SC_STATE_VAL.SELF_TEST : lblStatus.Text += "Modem performing a self test."
+            Case M10_API.SC_STATE_VAL.LOCAL_LOOP_BACK : lblStatus.Text += "Modem performing a local loop back."
+            Case M10_API.SC_STATE_VAL.GWY_LOOP_BACK : lblStatus.Text += "Modem performaing gatway loop back."
         End Select
 
         ' Parse message queue
