@@ -35,20 +35,20 @@ Public Class M10Satellite
     End Function
 
     Public Function SendCommunicationsCommand(ByVal gwy_id As Byte, ByVal type_code As CCTYPE_CODE, ByVal value As UInt32) As Integer
-        Return DLLSC_sndCommunicationsCommand(hndl, NextPacket(), type_code, value, gwy_id)
+        Return DLLSC_sndCommunicationsCommand(hndl, CountUp(pkt_seq_num), type_code, value, gwy_id)
     End Function
 
     Public Function SendMessage(ByVal gwy_id As Byte, ByVal wait_for_poll As Boolean, ByVal ack_level As ACK_LEVEL, _
             ByVal priority As PRIORITY_LEVEL, ByVal msg_body_type As MESSAGE_BODY_TYPE, ByVal msg_data_type As DATA_TYPE, _
             ByVal address_list() As EMAIL_ADDRESS, ByVal subject As String, ByVal msg_body As String) As Integer
-        mha_ref_num = (mha_ref_num + 1) Mod 256
-        Return DLLSC_sndMessage(hndl, NextPacket(), gwy_id, wait_for_poll, ack_level, priority, msg_body_type, _
-            msg_data_type, mha_ref_num, address_list, address_list.Length, subject, subject.Length, msg_body, msg_body.Length)
+        Return DLLSC_sndMessage(hndl, CountUp(pkt_seq_num), gwy_id, wait_for_poll, ack_level, priority, msg_body_type, _
+            msg_data_type, CountUp(mha_ref_num), address_list, address_list.Length, subject, subject.Length, msg_body, msg_body.Length)
     End Function
 
-    Private Function NextPacket() As Byte
-        pkt_seq_num = (pkt_seq_num + 1) Mod 256
-        Return pkt_seq_num
+    ''' <summary>Counts number up by one, from 255 round to 0, and returns it.</summary>
+    Private Shared Function CountUp(ByRef number As Byte) As Byte
+        number = (number + 1) Mod 256
+        Return number
     End Function
 
 End Class
